@@ -36,7 +36,7 @@ Partial Class MainWindow
             aspectsSystem = CType(Activator.CreateInstance(Type.GetTypeFromCLSID(factory)), Afw.Interop.ABBObjectAutomationInterfaces.ABBSystems)
 
             OResolver = aspectsSystem.DefaultSystem
-            Objects = OResolver.Item("")
+            Objects = OResolver.Objects("")
             structureCursor = OResolver.StructureCursor
         Catch ex As System.Exception
             Dim result As System.Windows.Forms.DialogResult = System.Windows.Forms.MessageBox.Show("Zugriff auf Ihr ctrl.xml bitte [Start] - [Systeminformationen] [Sourcen Suchpfad] [checken].")

@@ -243,8 +243,8 @@ Partial Public Class MainWindow
                                                                                 If Not (File.Exists(tpath)) Then            ' \ABB\PhdHistorian
                                                                                     ' Replace inserts a space before "(x86)", e.g.
                                                                                     ' "C:\Program Files(x86)" becomes "C:\Program Files
-                                                                                    ' (x86)".
-                                                                                    tpath = String.Concat(System.Environment.GetEnvironmentVariable("ProgramFiles(x86)").Replace("(x86)", " (x86)"), "\ABB\IndustrialIT\System 800xA\System\Engine\PhdHistorian\", msg)
+                                                                                    ' (x86)". An unset variable (32-bit Windows) counts as "".
+                                                                                    tpath = String.Concat((System.Environment.GetEnvironmentVariable("ProgramFiles(x86)") & "").Replace("(x86)", " (x86)"), "\ABB\IndustrialIT\System 800xA\System\Engine\PhdHistorian\", msg)
                                                                                     If Not (File.Exists(tpath)) Then        ' \ABB\PhdHistorian
                                                                                         tpath = ""
                                                                                     End If
@@ -296,9 +296,9 @@ Partial Public Class MainWindow
         Dim fv As FileVersionInfo
         Try
             ' FileVersionInfo reads the Win32 version resource, so it also works for native files.
-            ' An empty path throws and leaves the column blank.
+            ' An empty path throws and leaves the column blank, as does a file without a version.
             fv = FileVersionInfo.GetVersionInfo(tpath)
-            strFileVersion = fv.FileVersion
+            strFileVersion = fv.FileVersion & ""
         Catch ex As Exception
             strFileVersion = ""
         End Try

@@ -17,27 +17,27 @@ Partial Class MainWindow
     ''' </summary>
     Private Sub doCompare()
         Dim aspectListForId As Afw.Interop.ABBObjectAutomationInterfaces.ABBAspects
+        Dim aspectCountOwn As Long
         Dim aspectCountInherited As Long
-        Dim aspectCountObject As Long
 
-        Dim aspectsSystem As Afw.Interop.ABBObjectAutomationInterfaces.ABBSystems
-        Dim OResolver As Afw.Interop.ABBObjectAutomationInterfaces.ABBSystem
+        Dim systems As Afw.Interop.ABBObjectAutomationInterfaces.ABBSystems
+        Dim defaultSystem As Afw.Interop.ABBObjectAutomationInterfaces.ABBSystem
         Dim Objects As Afw.Interop.ABBObjectAutomationInterfaces.ABBObjects
         Dim structureCursor As Afw.Interop.ABBObjectAutomationInterfaces.ABBStructureCursor
 
         Dim x As Integer
 
-        Dim ErrorMessage As String
+        Dim standard As String
 
         Try
             ' The CLSID is looked up in the registry. An unregistered class throws and is handled
             ' by the Catch below.
-            Dim factory As New Guid("e0e1031c-427d-4991-8201-ed978c2d4780")
-            aspectsSystem = CType(Activator.CreateInstance(Type.GetTypeFromCLSID(factory)), Afw.Interop.ABBObjectAutomationInterfaces.ABBSystems)
+            Dim clsid As New Guid("e0e1031c-427d-4991-8201-ed978c2d4780")
+            systems = CType(Activator.CreateInstance(Type.GetTypeFromCLSID(clsid)), Afw.Interop.ABBObjectAutomationInterfaces.ABBSystems)
 
-            OResolver = aspectsSystem.DefaultSystem
-            Objects = OResolver.Objects("")
-            structureCursor = OResolver.StructureCursor
+            defaultSystem = systems.DefaultSystem
+            Objects = defaultSystem.Objects("")
+            structureCursor = defaultSystem.StructureCursor
         Catch ex As System.Exception
             Dim result As System.Windows.Forms.DialogResult = System.Windows.Forms.MessageBox.Show("Zugriff auf Ihr ctrl.xml bitte [Start] - [Systeminformationen] [Sourcen Suchpfad] [checken].")
             Return
@@ -56,16 +56,15 @@ Partial Class MainWindow
         ' log engineering stuff
         Do Until structureCursor.Object.Name = ""
             If structureCursor.Object.ObjectType.Name = "AspectCategory" Then
-                aspectListForId = OResolver.AspectCategories.Item(structureCursor.Object.id).Aspects
+                aspectListForId = defaultSystem.AspectCategories.Item(structureCursor.Object.id).Aspects
 
-                ' The False call must come before the True call. aspectCountInherited holds the
-                ' count without inherited aspects, and aspectCountObject holds only the extra
-                ' ones. For example, 5 own and 8 in total print as "  5  3".
+                ' The False call must come before the True call. For example, 5 own and 8 in
+                ' total print as "  5  3".
                 aspectListForId.IncludeInheritedAspects(False)
-                aspectCountInherited = aspectListForId.Count
+                aspectCountOwn = aspectListForId.Count
 
                 aspectListForId.IncludeInheritedAspects(True)
-                aspectCountObject = aspectListForId.Count - aspectCountInherited
+                aspectCountInherited = aspectListForId.Count - aspectCountOwn
 
                 ' Categories whose name contains "Device" are tagged Custom and all others Eng.
                 ' Each count is padded to 3 digits, so counts above 999 widen the row.
@@ -73,16 +72,16 @@ Partial Class MainWindow
                     Writeline(structureCursor.Object.id &
                               "  name: " & structureCursor.Object.Name _
                                                .PadRight(60) &
-                              " aspect gesamt: " & aspectCountInherited.ToString.PadLeft(3) &
-                              aspectCountObject.ToString.PadLeft(3) &
+                              " aspect gesamt: " & aspectCountOwn.ToString.PadLeft(3) &
+                              aspectCountInherited.ToString.PadLeft(3) &
                               "  Custom"
                               )
                 Else
                     Writeline(structureCursor.Object.id &
                               "  name: " & structureCursor.Object.Name _
                                                .PadRight(60) &
-                              " aspect gesamt: " & aspectCountInherited.ToString.PadLeft(3) &
-                              aspectCountObject.ToString.PadLeft(3) &
+                              " aspect gesamt: " & aspectCountOwn.ToString.PadLeft(3) &
+                              aspectCountInherited.ToString.PadLeft(3) &
                               "  Eng       ")
                 End If
 
@@ -98,7 +97,7 @@ Partial Class MainWindow
         ' x starts at 0 by default and indexes items 0 to Count - 1.
         Do While x < Objects.Count
             If Not Objects.Item(x).Name = "" Then
-                ErrorMessage = "standard"
+                standard = "standard"
                 Dim hotfix As String = "standard"
 
                 ' Windows accepts the mix of "/" and "\" here. The first matching subfolder sets
@@ -106,13 +105,13 @@ Partial Class MainWindow
                 ' only checked when the standard folder exists.
                 If System.IO.Directory.Exists("\ABB\IndustrialIT\System 800xA\System/users/engineer01/" & Objects.Item(x).Name & "\standard") Then
                     If System.IO.Directory.Exists("\ABB\IndustrialIT\System 800xA\System/users/engineer01/" & Objects.Item(x).Name & "\standard\System") Then
-                        ErrorMessage = "0"
+                        standard = "0"
                     ElseIf System.IO.Directory.Exists("\ABB\IndustrialIT\System 800xA\System/users/engineer01/" & Objects.Item(x).Name & "\standard\Circuit\XDCRs") Then
-                        ErrorMessage = "2"
+                        standard = "2"
                     ElseIf System.IO.Directory.Exists("\ABB\IndustrialIT\System 800xA\System/users/engineer01/" & Objects.Item(x).Name & "\standard\Circuit\Square_Boxes") Then
-                        ErrorMessage = "Teststand.ctrl.xml_Error3_Negative Testwert keine Temp"
+                        standard = "Teststand.ctrl.xml_Error3_Negative Testwert keine Temp"
                     ElseIf System.IO.Directory.Exists("\ABB\IndustrialIT\System 800xA\System/users/engineer01/" & Objects.Item(x).Name & "\standard\Circuit\Dial_Gauges") Then
-                        ErrorMessage = "Teststand.ctrl.xml_Error4_HTL_Auswertung_"
+                        standard = "Teststand.ctrl.xml_Error4_HTL_Auswertung_"
                     End If
                     If System.IO.Directory.Exists("\ABB\IndustrialIT\System 800xA\System/users/engineer01/" & Objects.Item(x).Name & "\hotfix\System") Then
                         hotfix = "0"
@@ -128,10 +127,10 @@ Partial Class MainWindow
                 ' later overwrites it with the full report.
                 txtInfo.Text = txtInfo.Text & Environment.NewLine & Objects.Item(x).Name & " ..."
                 System.Windows.Forms.Application.DoEvents()
-                ' ErrorMessage is reused to build the row: the name padded to 60, then the
+                ' standard is reused to build the row: the name padded to 60, then the
                 ' standard-folder code, then the hotfix code.
-                ErrorMessage = Objects.Item(x).Name.PadRight(60) & ErrorMessage & " " & hotfix
-                Writeline(ErrorMessage)
+                standard = Objects.Item(x).Name.PadRight(60) & standard & " " & hotfix
+                Writeline(standard)
             End If
             x = x + 1
         Loop
@@ -145,8 +144,8 @@ Partial Class MainWindow
         Writeline("end of report")
 
         structureCursor = Nothing
-        OResolver = Nothing
-        aspectsSystem = Nothing
+        defaultSystem = Nothing
+        systems = Nothing
         Objects = Nothing
         aspectListForId = Nothing
         Button1.Visibility = Visibility.Visible

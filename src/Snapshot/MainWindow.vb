@@ -39,7 +39,7 @@ Partial Class MainWindow
             Objects = defaultSystem.Objects("")
             structureCursor = defaultSystem.StructureCursor
         Catch ex As System.Exception
-            Dim result As System.Windows.Forms.DialogResult = System.Windows.Forms.MessageBox.Show("Zugriff auf Ihr ctrl.xml bitte [Start] - [Systeminformationen] [Sourcen Suchpfad] [checken].")
+            System.Windows.Forms.MessageBox.Show("Zugriff auf Ihr ctrl.xml bitte [Start] - [Systeminformationen] [Sourcen Suchpfad] [checken].")
             Return
         End Try
 
@@ -51,7 +51,7 @@ Partial Class MainWindow
 
         structureCursor.SetCursor("scan.Structure.Anzeigegruppen.types", "ASPIC_CTRLXML")
         structureCursor.MarkSubtree()
-        Dim hasAspectsCtrlxml = structureCursor.CursorNext
+        structureCursor.CursorNext()
 
         ' log engineering stuff
         Do Until structureCursor.Object.Name = ""
@@ -127,10 +127,9 @@ Partial Class MainWindow
                 ' later overwrites it with the full report.
                 txtInfo.Text = txtInfo.Text & Environment.NewLine & Objects.Item(x).Name & " ..."
                 System.Windows.Forms.Application.DoEvents()
-                ' standard is reused to build the row: the name padded to 60, then the
+                ' The row: the name padded to 60, then the
                 ' standard-folder code, then the hotfix code.
-                standard = Objects.Item(x).Name.PadRight(60) & standard & " " & hotfix
-                Writeline(standard)
+                Writeline(Objects.Item(x).Name.PadRight(60) & standard & " " & hotfix)
             End If
             x = x + 1
         Loop

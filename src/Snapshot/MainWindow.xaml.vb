@@ -39,7 +39,7 @@ Partial Public Class MainWindow
     ''' After that it is shown and the save prompt follows.
     ''' </summary>
     Private Sub writeHDD()
-        Dim objBuild2 As System.Management.ManagementObjectSearcher
+        Dim diskSearcher As System.Management.ManagementObjectSearcher
         Dim objItem As System.Management.ManagementObject
 
         Dim tmpMac As String = ""
@@ -77,15 +77,15 @@ Partial Public Class MainWindow
         Next
         nic = Nothing
 
-        Dim OSFG As String
+        Dim osFullName As String
         Dim strInfo As String
         Dim OSVersion As String
         Dim OSArch As String
         strInfo = Nothing
-        OSFG = My.Computer.Info.OSFullName
+        osFullName = My.Computer.Info.OSFullName
         ' OSFullName can be Nothing, and the Contains checks below would fail on it.
-        If OSFG Is Nothing Then
-            OSFG = ""
+        If osFullName Is Nothing Then
+            osFullName = ""
         End If
         ' The numeric parts are stored as strings. The "6"/"2" tests compare text, while strMajor
         ' >= 6 converts back to a number. For example, 6.1 matches neither exact test and reaches
@@ -103,17 +103,17 @@ Partial Public Class MainWindow
         Me.writeLine(String.Concat(".Net -Version        ", System.Environment.Version.ToString))
 
         'rem --- write HDD volume
-        If strMajor.ToString = "6" And strMinor.ToString = "2" And OSFG.Contains("64") Then
+        If strMajor.ToString = "6" And strMinor.ToString = "2" And osFullName.Contains("64") Then
             Me.writeLine("PartitionInfoWin7")
-        ElseIf strMajor.ToString = "6" And strMinor.ToString = "2" And OSFG.Contains("64") Then
+        ElseIf strMajor.ToString = "6" And strMinor.ToString = "2" And osFullName.Contains("64") Then
             Me.writeLine("PartitionInfoWin7")
         ElseIf strMajor.ToString = "6" And strMinor.ToString = "0" Then
             Me.writeLine("PartitionInfoWin10")
         ElseIf strMajor >= 6 Then
             ' Win32_LogicalDisk returns every logical drive, including removable and network ones.
             ' Only the drive name, such as "C:", is written.
-            objBuild2 = New System.Management.ManagementObjectSearcher("root\CIMV2", "select * from Win32_LogicalDisk")
-            For Each objItem In objBuild2.Get()
+            diskSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "select * from Win32_LogicalDisk")
+            For Each objItem In diskSearcher.Get()
                 Me.writeLine(CStr(objItem("Name")))
             Next objItem
         Else

@@ -79,8 +79,6 @@ Partial Public Class MainWindow
 
         Dim osFullName As String
         Dim strInfo As String
-        Dim OSVersion As String
-        Dim OSArch As String
         strInfo = Nothing
         osFullName = My.Computer.Info.OSFullName
         ' OSFullName can be Nothing, and the Contains checks below would fail on it.
@@ -92,8 +90,6 @@ Partial Public Class MainWindow
         ' the WMI branch.
         strMajor = System.Environment.OSVersion.Version.Major
         strMinor = System.Environment.OSVersion.Version.Minor
-        OSVersion = System.Environment.OSVersion.Version.MajorRevision
-        OSArch = System.Environment.OSVersion.Version.MinorRevision
 
         'rem --- write OS
         Me.writeLine("")
@@ -275,8 +271,6 @@ Partial Public Class MainWindow
             If tpath = "" Then
                 tDateModified = ""
             Else
-                Dim dtFile As DateTime
-                dtFile = System.IO.File.GetLastWriteTime(tpath)
                 ' In a custom format "/" is replaced by the current culture's date separator, so
                 ' the output differs between regional settings.
                 tDateModified = File.GetLastWriteTime(tpath).ToString("dd/MM/yyyy")
